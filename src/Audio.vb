@@ -226,11 +226,12 @@ Public Class Audio
             Case ".MP3"
                 audiotag = Bass.BASS_ChannelGetTagsID3V1(sstream)
                 ' ID3v1 fields are read by position: 0 is the title, 1 the artist and 2 the album.
-                If audiotag.Count > 1 Then
+                ' A file without the tag gives Nothing.
+                If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                     strTrackArtist = audiotag(1)
                 Else
                     audiotag = Bass.BASS_ChannelGetTagsID3V2(sstream)
-                    If audiotag.Count > 1 Then
+                    If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                         For Each mp3tag In audiotag
                             ' ID3v2 entries come as "FRAME=value" strings. Length > 5 keeps
                             ' Substring in range and skips frames with an empty value.
@@ -242,6 +243,7 @@ Public Class Audio
                             End If
                         Next
                     End If
+                    Bass.BASS_ChannelStop(sstream)
                     Return ""
                 End If
         End Select
@@ -259,11 +261,11 @@ Public Class Audio
         Select Case isAudio.ToUpper
             Case ".MP3"
                 audiotag = Bass.BASS_ChannelGetTagsID3V1(dstream)
-                If audiotag.Count > 1 Then
+                If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                     strTrackTitle = audiotag(0)
                 Else
                     audiotag = Bass.BASS_ChannelGetTagsID3V2(dstream)
-                    If audiotag.Count > 1 Then
+                    If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                         For Each mp3tag In audiotag
                             If mp3tag.Length > 5 AndAlso mp3tag.Substring(0, 5) = "TIT2=" Then
                                 strTrackTitle = mp3tag.Substring(Len("TIT2="))
@@ -271,6 +273,7 @@ Public Class Audio
                             End If
                         Next
                     End If
+                    Bass.BASS_ChannelStop(dstream)
                     Return ""
                 End If
         End Select
@@ -287,11 +290,11 @@ Public Class Audio
         Select Case isAudio.ToUpper
             Case ".MP3"
                 audiotag = Bass.BASS_ChannelGetTagsID3V1(xstream)
-                If audiotag.Count > 1 Then
+                If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                     strTrackAlbum = audiotag(2)
                 Else
                     audiotag = Bass.BASS_ChannelGetTagsID3V2(xstream)
-                    If audiotag.Count > 1 Then
+                    If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                         For Each mp3tag In audiotag
                             If mp3tag.Length > 5 AndAlso mp3tag.Substring(0, 5) = "TALB=" Then
                                 strTrackAlbum = mp3tag.Substring(Len("TALB="))
@@ -299,6 +302,7 @@ Public Class Audio
                             End If
                         Next
                     End If
+                    Bass.BASS_ChannelStop(xstream)
                     Return ""
                 End If
         End Select
@@ -315,11 +319,11 @@ Public Class Audio
             Select Case isAudio.ToUpper
                 Case ".MP3"
                     audiotag = Bass.BASS_ChannelGetTagsID3V1(TempoChannel)
-                    If audiotag.Count > 1 Then
+                    If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                         Return audiotag(0)
                     Else
                         audiotag = Bass.BASS_ChannelGetTagsID3V2(TempoChannel)
-                        If audiotag.Count > 1 Then
+                        If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                             For Each mp3tag In audiotag
                                 If mp3tag.Length > 5 AndAlso mp3tag.Substring(0, 5) = "TIT2=" Then
                                     Return mp3tag.Substring(Len("TIT2="))
@@ -341,11 +345,11 @@ Public Class Audio
             Select Case isAudio.ToUpper
                 Case ".MP3"
                     audiotag = Bass.BASS_ChannelGetTagsID3V1(TempoChannel)
-                    If audiotag.Count > 1 Then
+                    If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                         Return audiotag(1)
                     Else
                         audiotag = Bass.BASS_ChannelGetTagsID3V2(TempoChannel)
-                        If audiotag.Count > 1 Then
+                        If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                             For Each mp3tag In audiotag
                                 If mp3tag.Length > 5 AndAlso mp3tag.Substring(0, 5) = "TPE1=" Then
                                     Return mp3tag.Substring(Len("TPE1="))
@@ -367,11 +371,11 @@ Public Class Audio
             Select Case isAudio.ToUpper
                 Case ".MP3"
                     audiotag = Bass.BASS_ChannelGetTagsID3V1(TempoChannel)
-                    If audiotag.Count > 1 Then
+                    If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                         Return audiotag(2)
                     Else
                         audiotag = Bass.BASS_ChannelGetTagsID3V2(TempoChannel)
-                        If audiotag.Count > 1 Then
+                        If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                             For Each mp3tag In audiotag
                                 If mp3tag.Length > 5 AndAlso mp3tag.Substring(0, 5) = "TALB=" Then
                                     Return mp3tag.Substring(Len("TALB="))

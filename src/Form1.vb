@@ -40,10 +40,9 @@ Public Class Form1
         If errorFound Then
             Label1.Text = System.IO.Path.GetFileName(path)
         Else
-            ' The fixed tag block pads its fields with NULs.
-            Label1.Text = ("Title: " & tag.title & vbNewLine & "Artist: " & tag.artist & vbNewLine & "Album: " & tag.album & vbNewLine & _
+            Label1.Text = "Title: " & tag.title & vbNewLine & "Artist: " & tag.artist & vbNewLine & "Album: " & tag.album & vbNewLine & _
                 "Year: " & tag.year & vbNewLine & "Track: " & tag.track & vbNewLine & "Genre: " & tag.content & vbNewLine & _
-                "Comment: " & tag.comment).Replace(vbNullChar, "")
+                "Comment: " & tag.comment
         End If
     End Sub
 

@@ -72,8 +72,8 @@ Public Class ID3V1Tag
             ResultStr = str1.Substring(0, (slen - 4) / 4)
             Return ResultStr
         ElseIf bbuf(0) = &HEF And bbuf(1) = &HBB And bbuf(2) = &HBF Then
-            ' The bytes after the three-byte mark are returned as they stand, one char per byte.
-            ResultStr = str.Substring(3, slen - 3)
+            ' The bytes after the three-byte mark are decoded as UTF-8.
+            ResultStr = System.Text.Encoding.UTF8.GetString(System.Text.Encoding.GetEncoding(28591).GetBytes(str.Substring(3, slen - 3)))
             Return ResultStr
         ElseIf bbuf(0) = &HFF And bbuf(1) = &HFE Then
             tptr = 2
@@ -119,6 +119,7 @@ Public Class ID3V1Tag
         titletext = "" : atext = "" : itext = "" : ptext = "" : ytext = "" : rtext = ""
         track = ""
         title = ""
+        album = ""
         artist = ""
         comment = ""
         content = ""
@@ -126,7 +127,8 @@ Public Class ID3V1Tag
         ErrorFound = False
         Try
             mystream = New FileStream(fn, FileMode.Open, FileAccess.Read)
-            br = New BinaryReader(mystream)
+            ' The fixed block is single-byte Latin-1 text, one char per byte.
+            br = New BinaryReader(mystream, System.Text.Encoding.GetEncoding(28591))
         Catch e As Exception
             ErrorFound = True
             Exit Sub
@@ -144,7 +146,7 @@ Public Class ID3V1Tag
             End If
             Dim i, tbl, tbm, tbn As Integer
             ' The bound keeps 100 bytes of slack, so the ID letters and the size byte, indexed
-            ' past i, stay inside dBuf.
+            ' past i, stay inside dBuf. The text stops at the end of dBuf.
             For i = 0 To dBuf.Length - 101
                 If dBuf(i) = 84 Then
                     tbl = i + 1 : tbm = tbl + 1 : tbn = tbm + 1
@@ -158,7 +160,7 @@ Public Class ID3V1Tag
                             ' = 116, so bytes 111 to 115 are read.
                             Dim ssize As Integer = dBuf(tbl)
                             tbl = tbl + 4
-                            Dim stail As Integer = tbl + ssize - 1
+                            Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
                                 rtext = rtext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
@@ -174,7 +176,7 @@ Public Class ID3V1Tag
                             tbl = i + 7
                             Dim ssize As Integer = dBuf(tbl)
                             tbl = tbl + 4
-                            Dim stail As Integer = tbl + ssize - 1
+                            Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
                                 ytext = ytext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
@@ -189,7 +191,7 @@ Public Class ID3V1Tag
                             tbl = i + 7
                             Dim ssize As Integer = dBuf(tbl)
                             tbl = tbl + 4
-                            Dim stail As Integer = tbl + ssize - 1
+                            Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
                                 ptext = ptext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
@@ -204,7 +206,7 @@ Public Class ID3V1Tag
                             tbl = i + 7
                             Dim ssize As Integer = dBuf(tbl)
                             tbl = tbl + 4
-                            Dim stail As Integer = tbl + ssize - 1
+                            Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
                                 itext = itext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
@@ -219,7 +221,7 @@ Public Class ID3V1Tag
                             tbl = i + 7
                             Dim ssize As Integer = dBuf(tbl)
                             tbl = tbl + 4
-                            Dim stail As Integer = tbl + ssize - 1
+                            Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
                                 atext = atext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
@@ -234,7 +236,7 @@ Public Class ID3V1Tag
                             tbl = i + 7
                             Dim ssize As Integer = dBuf(tbl)
                             tbl = tbl + 4
-                            Dim stail As Integer = tbl + ssize - 1
+                            Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
                                 titletext = titletext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
@@ -281,20 +283,20 @@ Public Class ID3V1Tag
             If titletext <> "" Then
                 title = myUnicodeDecoder(titletext)
             Else
-                title = New String(tarray)
+                title = New String(tarray).TrimEnd(ChrW(0), " "c)
             End If
             tarray = br.ReadChars(30)
             If ptext <> "" Then
                 artist = myUnicodeDecoder(ptext)
             Else
-                artist = New String(tarray)
+                artist = New String(tarray).TrimEnd(ChrW(0), " "c)
             End If
             System.Windows.Forms.Application.DoEvents()
             tarray = br.ReadChars(30)
             If atext <> "" Then
                 album = myUnicodeDecoder(atext)
             Else
-                album = New String(tarray)
+                album = New String(tarray).TrimEnd(ChrW(0), " "c)
             End If
             tarray = New Char(3) {}
             tarray = br.ReadChars(4)
@@ -311,10 +313,10 @@ Public Class ID3V1Tag
                 End If
             End If
             tarray = New Char(27) {}
-            ' A 28-char comment leaves two bytes in the block. The second of them is read below as
-            ' the track.
+            ' A 28-char comment leaves two bytes in the block. When the first is zero, the second is
+            ' read below as the track.
             tarray = br.ReadChars(28)
-            comment = New String(tarray)
+            comment = New String(tarray).TrimEnd(ChrW(0), " "c)
             track = ""
             Dim rtemp As String
             If itext <> "" Then
@@ -331,8 +333,8 @@ Public Class ID3V1Tag
                 rtemp = CInt(rtemp).ToString
             Else
                 tbyte = br.ReadByte()
-                tbyte = br.ReadByte()
-                rtemp = CInt(tbyte).ToString
+                rtemp = ""
+                If tbyte = 0 Then rtemp = CInt(br.ReadByte()).ToString
             End If
 badchar:
             track = rtemp
@@ -352,7 +354,7 @@ badchar:
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         ' disposedValue makes repeated Dispose calls do nothing after the first.
         If Not Me.disposedValue Then
-            mystream.Dispose()
+            If mystream IsNot Nothing Then mystream.Dispose()
         End If
         Me.disposedValue = True
     End Sub

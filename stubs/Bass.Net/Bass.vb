@@ -203,32 +203,32 @@ Namespace Un4seen.Bass
         End Function
 
         ''' <summary>Title, artist, album, year and comment from the 128-byte block that closes the
-        ''' channel's file; an empty array when the file has none.</summary>
+        ''' channel's file; Nothing when the file has none.</summary>
         Public Shared Function BASS_ChannelGetTagsID3V1(ByVal handle As Integer) As String()
             Dim chan As Channel = Find(handle)
-            If chan Is Nothing Then Return New String() {}
+            If chan Is Nothing Then Return Nothing
             Dim block As String
             Using reader As New BinaryReader(System.IO.File.OpenRead(chan.File))
-                If reader.BaseStream.Length < 128 Then Return New String() {}
+                If reader.BaseStream.Length < 128 Then Return Nothing
                 reader.BaseStream.Seek(-128, SeekOrigin.End)
                 block = Encoding.GetEncoding(28591).GetString(reader.ReadBytes(128))
             End Using
-            If Not block.StartsWith("TAG") Then Return New String() {}
+            If Not block.StartsWith("TAG") Then Return Nothing
             Dim trim As Char() = {ChrW(0), " "c}
             Return New String() {block.Substring(3, 30).Trim(trim), block.Substring(33, 30).Trim(trim),
                 block.Substring(63, 30).Trim(trim), block.Substring(93, 4).Trim(trim), block.Substring(97, 30).Trim(trim)}
         End Function
 
         ''' <summary>One "FRAMEID=value" string per text frame of an ID3v2.3 or 2.4 tag at the start of
-        ''' the channel's file; an empty array when there is no such tag.</summary>
+        ''' the channel's file; Nothing when there is no such tag.</summary>
         Public Shared Function BASS_ChannelGetTagsID3V2(ByVal handle As Integer) As String()
             Dim tags As New List(Of String)
             Dim chan As Channel = Find(handle)
-            If chan Is Nothing Then Return tags.ToArray()
+            If chan Is Nothing Then Return Nothing
             Dim data As Byte()
             Using reader As New BinaryReader(System.IO.File.OpenRead(chan.File))
                 data = reader.ReadBytes(10)
-                If data.Length < 10 OrElse Encoding.ASCII.GetString(data, 0, 3) <> "ID3" OrElse data(3) < 3 OrElse data(3) > 4 Then Return tags.ToArray()
+                If data.Length < 10 OrElse Encoding.ASCII.GetString(data, 0, 3) <> "ID3" OrElse data(3) < 3 OrElse data(3) > 4 Then Return Nothing
                 data = data.Concat(reader.ReadBytes(SyncSafe(data, 6))).ToArray()
             End Using
             Dim pos As Integer = 10

@@ -99,6 +99,7 @@ Public Class AudioTests
         Dim other As String = System.IO.Path.ChangeExtension(framesOnly, ".wav")
         System.IO.File.Copy(framesOnly, other)
         Assert.Equal("", Player.ReadTagTitle(other))
+        Assert.Equal("", Player.ReadTagTitle(Mp3File.Write(10)))
     End Sub
 
     <Fact>
@@ -106,6 +107,9 @@ Public Class AudioTests
         Assert.Equal("", Player.TrackTitle())
         Player.PlayMusic(Book, 0, False)
         Assert.Equal({"Moby Dick", "Melville", "Classics"}, {Player.TrackTitle(), Player.TrackArtist(), Player.TrackAlbum()})
+        Dim framesOnly As New Audio()
+        framesOnly.PlayMusic(Mp3File.Write(10, Mp3File.Id3v23("TIT2", 0, Mp3File.Latin1("Emma"), "TPE1", 0, Mp3File.Latin1("Austen"), "TALB", 0, Mp3File.Latin1("Novels"))), 0, False)
+        Assert.Equal({"Emma", "Austen", "Novels"}, {framesOnly.TrackTitle(), framesOnly.TrackArtist(), framesOnly.TrackAlbum()})
     End Sub
 
     <Fact>

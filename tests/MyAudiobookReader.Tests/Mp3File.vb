@@ -23,11 +23,11 @@ Module Mp3File
     ''' <summary>The 128-byte block at the end: a 28-byte comment, a zero, then the track byte.</summary>
     Function Id3v1(ByVal title As String, ByVal artist As String, ByVal album As String, ByVal year As String, ByVal comment As String, ByVal track As Byte) As Byte()
         Dim block(127) As Byte
-        Encoding.ASCII.GetBytes("TAG" & title).CopyTo(block, 0)
-        Encoding.ASCII.GetBytes(artist).CopyTo(block, 33)
-        Encoding.ASCII.GetBytes(album).CopyTo(block, 63)
-        Encoding.ASCII.GetBytes(year).CopyTo(block, 93)
-        Encoding.ASCII.GetBytes(comment).CopyTo(block, 97)
+        Latin1("TAG" & title).CopyTo(block, 0)
+        Latin1(artist).CopyTo(block, 33)
+        Latin1(album).CopyTo(block, 63)
+        Latin1(year).CopyTo(block, 93)
+        Latin1(comment).CopyTo(block, 97)
         block(126) = track
         Return block
     End Function
@@ -49,7 +49,7 @@ Module Mp3File
     End Function
 
     Function Latin1(ByVal text As String) As Byte()
-        Return Encoding.ASCII.GetBytes(text)
+        Return Encoding.GetEncoding(28591).GetBytes(text)
     End Function
 
     ''' <summary>UTF-16 little-endian text behind its byte order mark.</summary>
