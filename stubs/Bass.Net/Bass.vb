@@ -222,7 +222,6 @@ Namespace Un4seen.Bass
         ''' <summary>One "FRAMEID=value" string per text frame of an ID3v2.3 or 2.4 tag at the start of
         ''' the channel's file; Nothing when there is no such tag.</summary>
         Public Shared Function BASS_ChannelGetTagsID3V2(ByVal handle As Integer) As String()
-            Dim tags As New List(Of String)
             Dim chan As Channel = Find(handle)
             If chan Is Nothing Then Return Nothing
             Dim data As Byte()
@@ -231,6 +230,7 @@ Namespace Un4seen.Bass
                 If data.Length < 10 OrElse Encoding.ASCII.GetString(data, 0, 3) <> "ID3" OrElse data(3) < 3 OrElse data(3) > 4 Then Return Nothing
                 data = data.Concat(reader.ReadBytes(SyncSafe(data, 6))).ToArray()
             End Using
+            Dim tags As New List(Of String)
             Dim pos As Integer = 10
             While pos + 10 <= data.Length AndAlso data(pos) <> 0
                 Dim id As String = Encoding.ASCII.GetString(data, pos, 4)
