@@ -15,9 +15,9 @@ Public Class Audio
     Dim intLength As Long 'length of track (TempoChannel) in bytes
     Dim intLengthTime As Double 'length of track in seconds.
     Dim stream As IntPtr
-    Dim dstream As IntPtr
-    Dim sstream As IntPtr
-    Dim xstream As IntPtr
+    Dim TitleStream As IntPtr
+    Dim ArtistStream As IntPtr
+    Dim AlbumStream As IntPtr
     Const BASS_POS_BYTE As UInteger = &H0UI
     Dim dSounds As New Dictionary(Of Integer, IntPtr)
     Dim StartingPosition As Long = 0
@@ -216,21 +216,21 @@ Public Class Audio
     Public Function ReadTagArtist(ByVal Filename As String)
         ' This opens a second stream on the file just for tags, separate from playback. Each tag
         ' reader keeps its own stream field.
-        sstream = Bass.BASS_StreamCreateFile(Filename, 0, 0, BASSFlag.BASS_STREAM_AUTOFREE)
-        Bass.BASS_ChannelPause(sstream)
+        ArtistStream = Bass.BASS_StreamCreateFile(Filename, 0, 0, BASSFlag.BASS_STREAM_AUTOFREE)
+        Bass.BASS_ChannelPause(ArtistStream)
         Dim audiotag As String()
         Dim strTrackArtist As String = ""
         Dim mp3tag As String
         Dim isAudio = System.IO.Path.GetExtension(Filename)
         Select Case isAudio.ToUpper
             Case ".MP3"
-                audiotag = Bass.BASS_ChannelGetTagsID3V1(sstream)
+                audiotag = Bass.BASS_ChannelGetTagsID3V1(ArtistStream)
                 ' ID3v1 fields are read by position: 0 is the title, 1 the artist and 2 the album.
                 ' A file without the tag gives Nothing.
                 If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                     strTrackArtist = audiotag(1)
                 Else
-                    audiotag = Bass.BASS_ChannelGetTagsID3V2(sstream)
+                    audiotag = Bass.BASS_ChannelGetTagsID3V2(ArtistStream)
                     If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                         For Each mp3tag In audiotag
                             ' ID3v2 entries come as "FRAME=value" strings. Length > 5 keeps
@@ -243,16 +243,16 @@ Public Class Audio
                             End If
                         Next
                     End If
-                    Bass.BASS_ChannelStop(sstream)
+                    Bass.BASS_ChannelStop(ArtistStream)
                     Return ""
                 End If
         End Select
-        Bass.BASS_ChannelStop(sstream)
+        Bass.BASS_ChannelStop(ArtistStream)
         Return strTrackArtist
     End Function
     Public Function ReadTagTitle(ByVal Filename As String)
-        dstream = Bass.BASS_StreamCreateFile(Filename, 0, 0, BASSFlag.BASS_STREAM_AUTOFREE)
-        Bass.BASS_ChannelPause(dstream)
+        TitleStream = Bass.BASS_StreamCreateFile(Filename, 0, 0, BASSFlag.BASS_STREAM_AUTOFREE)
+        Bass.BASS_ChannelPause(TitleStream)
         Dim audiotag As String()
         Dim strTrackTitle As String = ""
         Dim mp3tag As String
@@ -260,11 +260,11 @@ Public Class Audio
 
         Select Case isAudio.ToUpper
             Case ".MP3"
-                audiotag = Bass.BASS_ChannelGetTagsID3V1(dstream)
+                audiotag = Bass.BASS_ChannelGetTagsID3V1(TitleStream)
                 If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                     strTrackTitle = audiotag(0)
                 Else
-                    audiotag = Bass.BASS_ChannelGetTagsID3V2(dstream)
+                    audiotag = Bass.BASS_ChannelGetTagsID3V2(TitleStream)
                     If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                         For Each mp3tag In audiotag
                             If mp3tag.Length > 5 AndAlso mp3tag.Substring(0, 5) = "TIT2=" Then
@@ -273,27 +273,27 @@ Public Class Audio
                             End If
                         Next
                     End If
-                    Bass.BASS_ChannelStop(dstream)
+                    Bass.BASS_ChannelStop(TitleStream)
                     Return ""
                 End If
         End Select
-        Bass.BASS_ChannelStop(dstream)
+        Bass.BASS_ChannelStop(TitleStream)
         Return strTrackTitle
     End Function
     Public Function ReadTagAlbum(ByVal Filename As String)
-        xstream = Bass.BASS_StreamCreateFile(Filename, 0, 0, BASSFlag.BASS_STREAM_AUTOFREE)
-        Bass.BASS_ChannelPause(xstream)
+        AlbumStream = Bass.BASS_StreamCreateFile(Filename, 0, 0, BASSFlag.BASS_STREAM_AUTOFREE)
+        Bass.BASS_ChannelPause(AlbumStream)
         Dim audiotag As String()
         Dim strTrackAlbum As String = ""
         Dim mp3tag As String
         Dim isAudio = System.IO.Path.GetExtension(Filename)
         Select Case isAudio.ToUpper
             Case ".MP3"
-                audiotag = Bass.BASS_ChannelGetTagsID3V1(xstream)
+                audiotag = Bass.BASS_ChannelGetTagsID3V1(AlbumStream)
                 If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                     strTrackAlbum = audiotag(2)
                 Else
-                    audiotag = Bass.BASS_ChannelGetTagsID3V2(xstream)
+                    audiotag = Bass.BASS_ChannelGetTagsID3V2(AlbumStream)
                     If audiotag IsNot Nothing AndAlso audiotag.Count > 1 Then
                         For Each mp3tag In audiotag
                             If mp3tag.Length > 5 AndAlso mp3tag.Substring(0, 5) = "TALB=" Then
@@ -302,11 +302,11 @@ Public Class Audio
                             End If
                         Next
                     End If
-                    Bass.BASS_ChannelStop(xstream)
+                    Bass.BASS_ChannelStop(AlbumStream)
                     Return ""
                 End If
         End Select
-        Bass.BASS_ChannelStop(xstream)
+        Bass.BASS_ChannelStop(AlbumStream)
         Return strTrackAlbum
     End Function
     Public Function TrackTitle()
