@@ -114,9 +114,9 @@ Public Class ID3V1Tag
     Public Sub New(ByVal fn As String, ByRef ErrorFound As Boolean)
         Dim InfoFound As Integer = 0
         Dim tbyte As Byte
-        Dim rtext, itext, titletext, atext, ptext, ytext As String
+        Dim contenttext, tracktext, titletext, albumtext, artisttext, yeartext As String
         Dim header(16) As Byte
-        titletext = "" : atext = "" : itext = "" : ptext = "" : ytext = "" : rtext = ""
+        titletext = "" : albumtext = "" : tracktext = "" : artisttext = "" : yeartext = "" : contenttext = ""
         track = ""
         title = ""
         album = ""
@@ -153,7 +153,7 @@ Public Class ID3V1Tag
                     If dBuf(tbl) = Asc("C"c) And dBuf(tbm) = Asc("O"c) And dBuf(tbn) = Asc("N"c) Then
                         ' Only the first frame with non-empty text is kept for each field. Later
                         ' copies are skipped.
-                        If rtext = "" Then
+                        If contenttext = "" Then
                             tbl = i + 7
                             ' Only the byte at i + 7 is taken as the size, and the text starts at
                             ' i + 11. For example, i = 100 and ssize = 6 give tbl = 111 and stail
@@ -162,7 +162,7 @@ Public Class ID3V1Tag
                             tbl = tbl + 4
                             Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
-                                rtext = rtext & ChrW(dBuf(tbl))
+                                contenttext = contenttext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
                             End While
                             ' The next loop step resumes at stail, past the text just read.
@@ -172,13 +172,13 @@ Public Class ID3V1Tag
                             Continue For
                         End If
                     ElseIf dBuf(tbl) = Asc("Y"c) And dBuf(tbm) = Asc("E"c) And dBuf(tbn) = Asc("R"c) Then
-                        If ytext = "" Then
+                        If yeartext = "" Then
                             tbl = i + 7
                             Dim ssize As Integer = dBuf(tbl)
                             tbl = tbl + 4
                             Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
-                                ytext = ytext & ChrW(dBuf(tbl))
+                                yeartext = yeartext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
                             End While
                             i = stail - 1
@@ -187,13 +187,13 @@ Public Class ID3V1Tag
                             Continue For
                         End If
                     ElseIf dBuf(tbl) = Asc("P"c) And dBuf(tbm) = Asc("E"c) And dBuf(tbn) = Asc("1"c) Then
-                        If ptext = "" Then
+                        If artisttext = "" Then
                             tbl = i + 7
                             Dim ssize As Integer = dBuf(tbl)
                             tbl = tbl + 4
                             Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
-                                ptext = ptext & ChrW(dBuf(tbl))
+                                artisttext = artisttext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
                             End While
                             i = stail - 1
@@ -202,13 +202,13 @@ Public Class ID3V1Tag
                             Continue For
                         End If
                     ElseIf dBuf(tbl) = Asc("R"c) And dBuf(tbm) = Asc("C"c) And dBuf(tbn) = Asc("K"c) Then
-                        If itext = "" Then
+                        If tracktext = "" Then
                             tbl = i + 7
                             Dim ssize As Integer = dBuf(tbl)
                             tbl = tbl + 4
                             Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
-                                itext = itext & ChrW(dBuf(tbl))
+                                tracktext = tracktext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
                             End While
                             i = stail - 1
@@ -217,13 +217,13 @@ Public Class ID3V1Tag
                             Continue For
                         End If
                     ElseIf dBuf(tbl) = Asc("A"c) And dBuf(tbm) = Asc("L"c) And dBuf(tbn) = Asc("B"c) Then
-                        If atext = "" Then
+                        If albumtext = "" Then
                             tbl = i + 7
                             Dim ssize As Integer = dBuf(tbl)
                             tbl = tbl + 4
                             Dim stail As Integer = Math.Min(tbl + ssize - 1, dBuf.Length)
                             While tbl < stail
-                                atext = atext & ChrW(dBuf(tbl))
+                                albumtext = albumtext & ChrW(dBuf(tbl))
                                 tbl = tbl + 1
                             End While
                             i = stail - 1
@@ -256,7 +256,7 @@ Public Class ID3V1Tag
         ' Pending window messages are processed here, so UI event handlers may run in the middle
         ' of the read.
         System.Windows.Forms.Application.DoEvents()
-        content = myUnicodeDecoder(rtext)
+        content = myUnicodeDecoder(contenttext)
         Try
             ' The fixed block is the last 128 bytes of the file.
             mystream.Seek(-128, SeekOrigin.End)
@@ -266,11 +266,11 @@ Public Class ID3V1Tag
             ' comment then stays empty.
             If New String(tarray) <> "TAG" Then
                 If InfoFound > 0 Then
-                    track = myUnicodeDecoder(itext)
-                    album = myUnicodeDecoder(atext)
+                    track = myUnicodeDecoder(tracktext)
+                    album = myUnicodeDecoder(albumtext)
                     title = myUnicodeDecoder(titletext)
-                    artist = myUnicodeDecoder(ptext)
-                    year = myUnicodeDecoder(ytext)
+                    artist = myUnicodeDecoder(artisttext)
+                    year = myUnicodeDecoder(yeartext)
                     Exit Sub
                 End If
                 ErrorFound = True
@@ -286,22 +286,22 @@ Public Class ID3V1Tag
                 title = New String(tarray).TrimEnd(ChrW(0), " "c)
             End If
             tarray = br.ReadChars(30)
-            If ptext <> "" Then
-                artist = myUnicodeDecoder(ptext)
+            If artisttext <> "" Then
+                artist = myUnicodeDecoder(artisttext)
             Else
                 artist = New String(tarray).TrimEnd(ChrW(0), " "c)
             End If
             System.Windows.Forms.Application.DoEvents()
             tarray = br.ReadChars(30)
-            If atext <> "" Then
-                album = myUnicodeDecoder(atext)
+            If albumtext <> "" Then
+                album = myUnicodeDecoder(albumtext)
             Else
                 album = New String(tarray).TrimEnd(ChrW(0), " "c)
             End If
             tarray = New Char(3) {}
             tarray = br.ReadChars(4)
-            If ytext <> "" Then
-                year = myUnicodeDecoder(ytext)
+            If yeartext <> "" Then
+                year = myUnicodeDecoder(yeartext)
             Else
                 Dim tyear As String
                 tyear = New String(tarray)
@@ -319,8 +319,8 @@ Public Class ID3V1Tag
             comment = New String(tarray).TrimEnd(ChrW(0), " "c)
             track = ""
             Dim rtemp As String
-            If itext <> "" Then
-                rtemp = myUnicodeDecoder(itext)
+            If tracktext <> "" Then
+                rtemp = myUnicodeDecoder(tracktext)
                 Dim ct As Integer = 0
                 Dim tchar As Char
                 While ct < rtemp.Length
