@@ -25,8 +25,7 @@ Public Class Audio
     Private Function SecondsToTime(ByVal dSeconds As Double) As String
         If dSeconds = -1 Then dSeconds = 1
         ' Hours are dropped, so 3725 s shows as 02:05. An input of -1 is shown as 00:01.
-        SecondsToTime = Format(DateAdd("s", dSeconds, "00:00"), "mm:ss")
-        Return SecondsToTime
+        Return Format(DateAdd("s", dSeconds, "00:00"), "mm:ss")
     End Function
     Public Sub New()
         Dim pluginDir As String = Application.StartupPath + "\bass_fx.dll"
@@ -104,7 +103,7 @@ Public Class Audio
             Do Until booAbortMusic = True Or dSecondPosition >= intLengthTime Or dSecondPosition < 0 'intlengthtime is the sec at the end of the track.
                 ' Polling every 900 ms means the end of the track or an abort is noticed up to
                 ' about 0.9 s late. StopMusic's 1000 ms join allows for one such sleep.
-                Thread.Sleep(900)
+                Thread.Sleep(ThreadTimeDelay)
                 pos = Bass.BASS_ChannelGetPosition(TempoChannel, BASSMode.BASS_POS_BYTES)
                 dSecondPosition = Bass.BASS_ChannelBytes2Seconds(TempoChannel, pos)
             Loop
@@ -121,14 +120,12 @@ Public Class Audio
         Bass.BASS_SetVolume(Percentage / 100)
     End Sub
     Public Sub Pitch(ByVal Semitones As Single)
-        Dim test As Integer
         ' Semitones shift the pitch without changing speed. 0 is the original pitch.
-        test = CInt(Bass.BASS_ChannelSetAttribute(TempoChannel, BASSAttribute.BASS_ATTRIB_TEMPO_PITCH, Semitones))
+        Bass.BASS_ChannelSetAttribute(TempoChannel, BASSAttribute.BASS_ATTRIB_TEMPO_PITCH, Semitones)
     End Sub
     Public Sub Tempo(ByVal tempo As Single)
-        Dim test As Integer
         ' The tempo value is a percentage change, where 0 is normal speed and 20 plays 20% faster.
-        test = CInt(Bass.BASS_ChannelSetAttribute(TempoChannel, BASSAttribute.BASS_ATTRIB_TEMPO, tempo))
+        Bass.BASS_ChannelSetAttribute(TempoChannel, BASSAttribute.BASS_ATTRIB_TEMPO, tempo)
     End Sub
     Public Sub PauseMusic()
         If IsPlaying = 1 Then
@@ -146,8 +143,7 @@ Public Class Audio
         GetPlaybackPosition = 0
         If IsPlaying = 1 Or IsPlaying = 2 Then
             pos = Bass.BASS_ChannelGetPosition(TempoChannel, BASSMode.BASS_POS_BYTES)
-            Dim dRetVal As Double = Bass.BASS_ChannelBytes2Seconds(TempoChannel, pos)
-            GetPlaybackPosition = dRetVal
+            GetPlaybackPosition = Bass.BASS_ChannelBytes2Seconds(TempoChannel, pos)
         End If
     End Function
     Public Function GetTrackLength()
@@ -155,17 +151,14 @@ Public Class Audio
             Dim val2 As Integer
             ' val2 is an Integer, so the length is rounded to whole seconds before formatting.
             val2 = Bass.BASS_ChannelBytes2Seconds(TempoChannel, Bass.BASS_ChannelGetLength(TempoChannel, BASSMode.BASS_POS_BYTES))
-            Dim strwrite As String = SecondsToTime(val2)
-            Return strwrite
+            Return SecondsToTime(val2)
         Else
             Return "00:00"
         End If
     End Function
     Public Function GetTrackLengthSeconds() As Double
         If IsPlaying = 1 Or IsPlaying = 2 Then
-            Dim val2 As Double
-            val2 = Bass.BASS_ChannelBytes2Seconds(TempoChannel, Bass.BASS_ChannelGetLength(TempoChannel, BASSMode.BASS_POS_BYTES))
-            Return val2
+            Return Bass.BASS_ChannelBytes2Seconds(TempoChannel, Bass.BASS_ChannelGetLength(TempoChannel, BASSMode.BASS_POS_BYTES))
         Else
             Return 0
         End If
@@ -175,7 +168,7 @@ Public Class Audio
     ''' </summary>
     Public Sub SkipTo(ByVal time As Long)
         If IsPlaying = 1 Or IsPlaying = 2 Then
-            Bass.BASS_ChannelSetPosition(TempoChannel, CLng(time), BASSMode.BASS_POS_BYTES)
+            Bass.BASS_ChannelSetPosition(TempoChannel, time, BASSMode.BASS_POS_BYTES)
         End If
     End Sub
     Public Sub SkipToSeconds(ByVal time As Double)
@@ -199,8 +192,7 @@ Public Class Audio
     ''' getters it does not check IsPlaying.
     ''' </summary>
     Public Function GetPlaybackPositionLong() As Long
-        Dim pos As Long = Bass.BASS_ChannelGetPosition(TempoChannel, BASSMode.BASS_POS_BYTES)
-        Return pos
+        Return Bass.BASS_ChannelGetPosition(TempoChannel, BASSMode.BASS_POS_BYTES)
     End Function
     Public Function MusicStatus()
         Return IsPlaying
