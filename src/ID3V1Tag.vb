@@ -33,7 +33,6 @@ Public Class ID3V1Tag
         Return decoder.GetString(bytebuf, 0, slen)
     End Function
     'Decodes a tag string according to its byte order mark
-    Dim ResultStr As String
     ''' <summary>
     ''' Each char of str carries one raw frame byte, taken from ChrW of that byte, so AscW returns
     ''' the byte unchanged. The first four bytes pick the encoding. A string shorter than four chars
@@ -46,7 +45,6 @@ Public Class ID3V1Tag
         Dim slen As Integer
         Dim tptr As Integer
         slen = str.Length
-        ResultStr = ""
         For i = 0 To 3
             If i > slen - 1 Then
                 bbuf(i) = 0
@@ -69,12 +67,10 @@ Public Class ID3V1Tag
             Dim str1 As String = UTF_32LE_decoder(tbuf)
             ' Each UTF-32 char takes four bytes after the 4-byte mark. For example, slen 16 gives
             ' (16 - 4) / 4 = 3 chars.
-            ResultStr = str1.Substring(0, (slen - 4) / 4)
-            Return ResultStr
+            Return str1.Substring(0, (slen - 4) / 4)
         ElseIf bbuf(0) = &HEF And bbuf(1) = &HBB And bbuf(2) = &HBF Then
             ' The bytes after the three-byte mark are decoded as UTF-8.
-            ResultStr = System.Text.Encoding.UTF8.GetString(System.Text.Encoding.GetEncoding(28591).GetBytes(str.Substring(3, slen - 3)))
-            Return ResultStr
+            Return System.Text.Encoding.UTF8.GetString(System.Text.Encoding.GetEncoding(28591).GetBytes(str.Substring(3, slen - 3)))
         ElseIf bbuf(0) = &HFF And bbuf(1) = &HFE Then
             tptr = 2
             For i = 0 To 259
@@ -87,8 +83,7 @@ Public Class ID3V1Tag
             Next
             ' Only the bytes after the mark are decoded. For example, FF FE 41 00 42 00 has slen
             ' 6, so 4 bytes are decoded, giving "AB".
-            ResultStr = UTF_16LE_decoder(tbuf, slen - 2)
-            Return ResultStr
+            Return UTF_16LE_decoder(tbuf, slen - 2)
         ElseIf bbuf(0) = &HFE And bbuf(1) = &HFF Then
             tptr = 2
             For i = 0 To 259
@@ -99,8 +94,7 @@ Public Class ID3V1Tag
                 End If
                 tptr = tptr + 1
             Next
-            ResultStr = UTF_16BE_decoder(tbuf, slen - 2)
-            Return ResultStr
+            Return UTF_16BE_decoder(tbuf, slen - 2)
         Else
             ' With no recognised mark, the text is returned unchanged.
             Return str
@@ -148,7 +142,7 @@ Public Class ID3V1Tag
             ' The bound keeps 100 bytes of slack, so the ID letters and the size byte, indexed
             ' past i, stay inside dBuf. The text stops at the end of dBuf.
             For i = 0 To dBuf.Length - 101
-                If dBuf(i) = 84 Then
+                If dBuf(i) = Asc("T"c) Then
                     tbl = i + 1 : tbm = tbl + 1 : tbn = tbm + 1
                     If dBuf(tbl) = Asc("C"c) And dBuf(tbm) = Asc("O"c) And dBuf(tbn) = Asc("N"c) Then
                         ' Only the first frame with non-empty text is kept for each field. Later
@@ -276,7 +270,6 @@ Public Class ID3V1Tag
                 ErrorFound = True
                 Exit Sub
             End If
-            tarray = New Char(29) {}
             tarray = br.ReadChars(30)
             ' For each field, frame text takes precedence over the fixed block. The block is still
             ' read in order to advance the position.
@@ -298,7 +291,6 @@ Public Class ID3V1Tag
             Else
                 album = New String(tarray).TrimEnd(ChrW(0), " "c)
             End If
-            tarray = New Char(3) {}
             tarray = br.ReadChars(4)
             If yeartext <> "" Then
                 year = myUnicodeDecoder(yeartext)
@@ -312,7 +304,6 @@ Public Class ID3V1Tag
                     year = ""
                 End If
             End If
-            tarray = New Char(27) {}
             ' A 28-char comment leaves two bytes in the block. When the first is zero, the second is
             ' read below as the track.
             tarray = br.ReadChars(28)
