@@ -22,7 +22,7 @@ Public Class Audio
     Dim dSounds As New Dictionary(Of Integer, IntPtr)
     Dim StartingPosition As Long = 0
     Public Declare Function BASS_FX_TempoCreate Lib "bass_fx.dll" (ByVal chan As Long, ByVal flags As Long) As Long
-    Private Function SecondsToTime(ByVal dSeconds As Double) As String
+    Friend Function SecondsToTime(ByVal dSeconds As Double) As String
         If dSeconds = -1 Then dSeconds = 1
         ' Hours are dropped, so 3725 s shows as 02:05. An input of -1 is shown as 00:01.
         Return Format(DateAdd("s", dSeconds, "00:00"), "mm:ss")

@@ -77,7 +77,7 @@ Public Class Form1
         Label2.Text = Choose(status + 1, "Stopped", "Playing", "Paused")
         Dim position As Double = Player.GetPlaybackPosition()
         Dim length As Double = Player.GetTrackLengthSeconds()
-        Label3.Text = Format(DateAdd("s", position, "00:00"), "mm:ss") & " / " & Player.GetTrackLength()
+        Label3.Text = Player.SecondsToTime(position) & " / " & Player.GetTrackLength()
         TrackBar1.Value = If(length > 0, position / length * 100, 0)
     End Sub
 
